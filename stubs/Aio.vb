@@ -78,10 +78,8 @@ Module Aio
         m_Range = 0
         m_RepeatTimes = 1
         m_Clock = 10
-        m_SamplingTimes = 0
-        m_Data = Nothing
         m_Enabled.Clear()
-        Return 0
+        Return AioResetAoMemory(Id)
     End Function
 
     Public Function AioSetAoChannels(ByVal Id As Short, ByVal AoChannels As Short) As Integer

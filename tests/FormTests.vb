@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Reflection
-Imports eTest_GeneratingFromDataFile
 
 ' Drives the shown form, with the board's stand-in behind it, through its own controls.
 Public Class FormTests
