@@ -232,7 +232,7 @@ Public Class eTest_GeneratingFromDataFile
 
         ' 出力データが読み込まれていない場合
         If m_AoData Is Nothing Then
-            ' m_AoData stays Nothing until a CSV load reaches ReDim.
+            ' m_AoData stays Nothing until a CSV load completes.
             TextInf.Text = "出力データが読み込まれていません"
             Exit Sub
         End If
@@ -259,6 +259,10 @@ Public Class eTest_GeneratingFromDataFile
         End If
 
         ' クロック周期を設定する(入力値[usec])
+        If Not IsNumeric(TextClock.Text) Then
+            TextInf.Text = "クロック周期が数値ではありません"
+            Exit Sub
+        End If
         RetCode = AioSetAoSamplingClock(m_Id, CSng(TextClock.Text))
         If RetCode <> 0 Then
             ErrorHandler("AioSetAoSamplingClock", RetCode)
@@ -275,6 +279,10 @@ Public Class eTest_GeneratingFromDataFile
         ' チャネルを有効にする
         For i = 0 To m_Channels - 1
             RetCode = AioEnableAo(m_Id, CShort(i))
+            If RetCode <> 0 Then
+                ErrorHandler("AioEnableAo", RetCode)
+                Exit Sub
+            End If
         Next i
 
         ' データ出力を開始する
@@ -332,9 +340,13 @@ Public Class eTest_GeneratingFromDataFile
     '==================================================================
     Private Sub LoadDataFromCSV(ByVal FileName As String)
         ' Read from file.
-        Dim reader As New StreamReader(FileName, System.Text.Encoding.Default)
+        Dim reader As StreamReader = Nothing
+        ' The data of the last good load, put back when this one fails.
+        Dim LastData() As Single = m_AoData
+        Dim LastTimes As Integer = m_SamplingTimes
         Try
             Dim i As Integer
+            reader = New StreamReader(FileName, System.Text.Encoding.Default)
             TextInf.Text = "データを読み込んでいます"
             ' ファイルの行数を取得する
             m_SamplingTimes = 0
@@ -354,19 +366,20 @@ Public Class eTest_GeneratingFromDataFile
             ReDim m_AoData(0 To m_SamplingTimes - 1)                ' 読み込み用の配列を行数分取得する
             For i = 0 To m_SamplingTimes - 1
                 ' Each line must hold exactly one number in the current culture's format; a blank
-                ' line or "1,2" throws here, leaving m_AoData resized with zeros after the last
-                ' parsed value.
+                ' line or "1,2" throws here, and the Catch puts back the last good data.
                 m_AoData(i) = CSng(reader.ReadLine)
             Next i
 
         Catch ex As Exception
+            m_AoData = LastData
+            m_SamplingTimes = LastTimes
             ' エラーメッセージを表示する
             TextInf.Text = "データの読み込みを完了できません" + vbCrLf
             TextInf.Text &= ex.Message
-            ' Finally still runs, so the reader is closed, and the success message is skipped.
+            ' Finally still runs, so an opened reader is closed, and the success message is skipped.
             Exit Sub
         Finally
-            reader.Close()
+            If reader IsNot Nothing Then reader.Close()
         End Try
         TextInf.Text = "データの読み込みが完了しました"
     End Sub

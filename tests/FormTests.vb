@@ -23,8 +23,12 @@ Public Class FormTests
     Private Sub Load(ByVal ParamArray Lines() As String)
         Dim FileName As String = Path.GetTempFileName()
         File.WriteAllLines(FileName, Lines)
-        GetType(eTest_GeneratingFromDataFile.eTest_GeneratingFromDataFile).GetMethod("LoadDataFromCSV", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Form, New Object() {FileName})
+        LoadFile(FileName)
         File.Delete(FileName)
+    End Sub
+
+    Private Sub LoadFile(ByVal FileName As String)
+        GetType(eTest_GeneratingFromDataFile.eTest_GeneratingFromDataFile).GetMethod("LoadDataFromCSV", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Form, New Object() {FileName})
     End Sub
 
     ' Lets the form handle the board's messages until Done holds, for at most ten seconds.
@@ -73,9 +77,15 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub LoadWithALineThatIsNotOneNumberShowsTheMessage()
+    Public Sub LoadThatFailsShowsTheMessageAndKeepsTheLastData()
+        Form.ButtonInit.PerformClick()
+        Load("1", "2")
         Load("1", "x")
         Assert.Matches("^データの読み込みを完了できません" + vbCrLf + ".+", Form.TextInf.Text)
+        LoadFile(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() + ".csv"))
+        Assert.Matches("^データの読み込みを完了できません" + vbCrLf + ".+", Form.TextInf.Text)
+        Form.ButtonStart.PerformClick()
+        Assert.Contains("data=1 2" + Environment.NewLine, Out.ToString())
     End Sub
 
     <Fact>
@@ -97,9 +107,12 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub StartWithAClockOfZeroShowsTheError()
+    Public Sub StartWithABadClockShowsTheError()
         Form.ButtonInit.PerformClick()
         Load("1")
+        Form.TextClock.Text = ""
+        Form.ButtonStart.PerformClick()
+        Assert.Equal("クロック周期が数値ではありません", Form.TextInf.Text)
         Form.TextClock.Text = "0"
         Form.ButtonStart.PerformClick()
         Assert.Contains("関数AioSetAoSamplingClockでエラーが発生しました。", Form.TextInf.Text)
