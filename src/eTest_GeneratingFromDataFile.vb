@@ -63,7 +63,7 @@ Public Class eTest_GeneratingFromDataFile
 
         ' Case k only matches when the combo holds the items in the order added in the load
         ' handler; a SelectedIndex of -1 matches no case and sends range 0.
-        Select Case CShort(ComboRange.SelectedIndex)
+        Select Case ComboRange.SelectedIndex
             Case 0
                 DaRange = 0
             Case 1
