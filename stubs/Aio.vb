@@ -5,7 +5,6 @@
 '   given, refuses what a board cannot take with its own error codes, writes what goes out
 '   to standard output and sends the output events to the form's window.
 '==================================================================
-Imports System.Collections.Generic
 Imports System.Reflection
 Imports System.Threading
 
@@ -27,8 +26,6 @@ Module Aio
 
     Dim m_Id As Short                                       ' 開いているボードのID(0=開いていない)
     Dim m_Channels As Short                                 ' 出力チャネル数
-    Dim m_MemoryType As Short                               ' 出力メモリ方式
-    Dim m_EventSamplingTimes As Integer                     ' イベントを送るデータ出力回数
     Dim m_hWnd As Integer                                   ' イベントを受け取るウィンドウ
     Dim m_Event As Integer                                  ' 送るイベント
     Dim m_Range As Short                                    ' 出力レンジ
@@ -36,7 +33,6 @@ Module Aio
     Dim m_Clock As Single                                   ' クロック周期[usec]
     Dim m_SamplingTimes As Integer                          ' 出力データ数
     Dim m_Data() As Single                                  ' 出力データ
-    Dim m_Enabled As New List(Of Short)                     ' 有効なチャネル
     Dim m_RepeatCount As Integer                            ' 出力済み繰り返し回数
     Dim m_Stop As ManualResetEvent                          ' 出力停止の合図
     Dim m_Output As Thread                                  ' 出力中のスレッド
@@ -71,14 +67,11 @@ Module Aio
         If Not IsOpen(Id) Then Return ERR_ID
         StopOutput()
         m_Channels = 1
-        m_MemoryType = 0
-        m_EventSamplingTimes = 1
         m_hWnd = 0
         m_Event = 0
         m_Range = 0
         m_RepeatTimes = 1
         m_Clock = 10
-        m_Enabled.Clear()
         Return AioResetAoMemory(Id)
     End Function
 
@@ -90,13 +83,11 @@ Module Aio
 
     Public Function AioSetAoMemoryType(ByVal Id As Short, ByVal MemoryType As Short) As Integer
         If Not IsOpen(Id) Then Return ERR_ID
-        m_MemoryType = MemoryType
         Return 0
     End Function
 
     Public Function AioSetAoEventSamplingTimes(ByVal Id As Short, ByVal SamplingTimes As Integer) As Integer
         If Not IsOpen(Id) Then Return ERR_ID
-        m_EventSamplingTimes = SamplingTimes
         Return 0
     End Function
 
@@ -146,7 +137,6 @@ Module Aio
     Public Function AioEnableAo(ByVal Id As Short, ByVal AoChannel As Short) As Integer
         If Not IsOpen(Id) Then Return ERR_ID
         If AoChannel < 0 OrElse AoChannel >= m_Channels Then Return ERR_CHANNEL
-        If Not m_Enabled.Contains(AoChannel) Then m_Enabled.Add(AoChannel)
         Return 0
     End Function
 
